@@ -17,6 +17,23 @@ Module MainModule
         End Try
     End Sub
 
+    ' ライセンスキーの確認
+    Function KeyCheck(ByVal strType As String) As Boolean
+        ' The key is the maker's RSA signature of the type, the software ID and the user ID. Only the public
+        ' half of the maker's key is here, so a key can be checked but not made.
+        If strType <> "U" Then Return False
+
+        Dim rsa As New System.Security.Cryptography.RSACryptoServiceProvider()
+        rsa.FromXmlString("<RSAKeyValue><Modulus>02xQxbW/fw+4B9CZfCo+YVIMVIfMM1BDUw9W8+3ENaCmwO45AEMeCW0kwKx+HfTD8Zy7nb2nK+ibBW09xKuqfbL4scZT7ylaN4uE3sRMGeRR7xMSeZ9I1tMGm9f2y/CogcEp3BWdQFf21QEblCPsbvU/Md1AI1J2UQSWyT6e+xk=</Modulus><Exponent>AQAB</Exponent></RSAKeyValue>")
+        Dim data As Byte() = System.Text.Encoding.UTF8.GetBytes(strType & ":" & Settings.Instance.SoftwareID & ":" & Settings.Instance.UserID)
+        Try
+            Return rsa.VerifyData(data, "SHA256", Convert.FromBase64String(Settings.Instance.UserKey))
+        Catch ex As Exception
+            ' A key that is not a signature at all (empty, not Base64, of another length) does not fit.
+            Return False
+        End Try
+    End Function
+
 #End Region
 
 

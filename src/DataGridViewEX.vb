@@ -1,0 +1,3 @@
+Public Class DataGridViewEX
+    Inherits DataGridView
+End Class
