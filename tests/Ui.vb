@@ -1,0 +1,124 @@
+Imports System.Collections.Generic
+Imports System.IO
+Imports System.Linq
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' Drives the program as a user would: a fresh profile, the start, and the modal windows (message boxes,
+''' dialogs, the file dialog) that a step opens, each answered in turn.
+''' </summary>
+Friend Module Ui
+
+    ' Texts of the message boxes answered so far
+    Public ReadOnly Messages As New List(Of String)
+
+    Public ReadOnly Property DataFile As String
+        Get
+            Return Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), "メール便計算システム", "Data.mdb")
+        End Get
+    End Property
+
+    Public ReadOnly Property Desktop As String
+        Get
+            Return Environment.GetFolderPath(Environment.SpecialFolder.Desktop)
+        End Get
+    End Property
+
+    ' A profile on which the program has never run, as a new process sees it.
+    Public Sub ClearProfile()
+        For Each dir As String In {Path.GetDirectoryName(DataFile), Desktop,
+                                   Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "メール便計算システム")}
+            If Directory.Exists(dir) Then Directory.Delete(dir, True)
+        Next
+        Directory.CreateDirectory(Desktop)
+        ' The program copies the template from beside the exe it runs as, here the test host.
+        Dim template As String = Path.Combine(Application.StartupPath, "Data.mdb")
+        If Not File.Exists(template) Then File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data.mdb"), template)
+        Settings.Instance = Nothing
+        Messages.Clear()
+    End Sub
+
+    ' How many steps are running, one inside another's answer
+    Private Depth As Integer
+
+    ' Runs a step; each modal window it opens goes to the next answer. A window that no answer is left for is
+    ' cancelled, and the step fails.
+    Public Sub Run(ByVal stepAction As Action, ByVal ParamArray answers() As Action(Of Form))
+        Dim pending As New Queue(Of Action(Of Form))(answers)
+        Dim unexpected As New List(Of String)
+        ' Only the windows that this step opens are its to answer.
+        Dim seen As New HashSet(Of Form)(Application.OpenForms.Cast(Of Form)())
+        Depth += 1
+        Dim level As Integer = Depth
+        Dim timer As New Timer With {.Interval = 50}
+        AddHandler timer.Tick,
+            Sub()
+                If level <> Depth Then Exit Sub
+                For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                    If f.Modal AndAlso f.Visible AndAlso seen.Add(f) Then
+                        If pending.Count = 0 Then
+                            unexpected.Add(f.GetType().Name & " " & f.Text)
+                            f.BeginInvoke(Sub() f.DialogResult = DialogResult.Cancel)
+                        Else
+                            Dim answer As Action(Of Form) = pending.Dequeue()
+                            f.BeginInvoke(Sub() answer(f))
+                        End If
+                    End If
+                Next
+            End Sub
+        timer.Start()
+        Try
+            stepAction()
+            Application.DoEvents()
+        Finally
+            timer.Stop()
+            timer.Dispose()
+            Depth -= 1
+        End Try
+        Assert.Empty(unexpected)
+        Assert.Empty(pending)
+    End Sub
+
+    ' Answers a message box with the given button, keeping its text.
+    Public Function Press(ByVal result As DialogResult) As Action(Of Form)
+        Return Sub(f)
+                   Messages.Add(CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)))
+                   f.DialogResult = result
+               End Sub
+    End Function
+
+    ' Answers the file dialog with a file.
+    Public Function Choose(ByVal fileName As String) As Action(Of Form)
+        Return Sub(f)
+                   Dim box As ComboBox = AllControls(f).OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
+                   box.Text = fileName
+                   CType(f.AcceptButton, Button).PerformClick()
+               End Sub
+    End Function
+
+    Public Function AllControls(ByVal parent As Control) As IEnumerable(Of Control)
+        Return parent.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(AllControls(c)))
+    End Function
+
+    ' Starts the program: frmMain, past the licence dialog through 試用.
+    Public Function StartMain() As frmMain
+        Dim main As New frmMain
+        Run(Sub() main.Show(), Sub(f) CType(f, dlgLicenceKey).btnTrial.PerformClick())
+        Return main
+    End Function
+
+    ' Runs SQL on the program's database through the OleDb provider that the program uses (the stand-in
+    ' compiled into it, else System.Data's).
+    Public Sub Execute(ByVal sql As String)
+        Dim name As String = "System.Data.OleDb.OleDbConnection"
+        Dim type As Type = If(GetType(frmMain).Assembly.GetType(name), GetType(DataTable).Assembly.GetType(name))
+        Using cn As Object = Activator.CreateInstance(type, Provider)
+            cn.Open()
+            Dim cmd As Object = cn.CreateCommand()
+            cmd.CommandText = sql
+            cmd.ExecuteNonQuery()
+        End Using
+    End Sub
+
+End Module
