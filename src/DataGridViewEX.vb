@@ -1,13 +1,16 @@
 ''' <summary>
 ''' The grid of all four forms. Mono's DataGridView raises the editing events otherwise than WinForms: a cell
-''' edited by keyboard is not dirty in CellValidating, CellParsing is never raised, CellValidated comes before
-''' the new value is committed, and a cell holding DBNull shows empty. Where the runtime is Mono, this class
-''' gives the forms what WinForms does; elsewhere it is the plain DataGridView.
+''' edited by keyboard is not dirty in CellValidating, which gets the value already parsed (text that does not
+''' parse never reaches it), CellParsing is never raised, CellValidated comes before the new value is committed,
+''' and a cell holding DBNull shows empty. Where the runtime is Mono, this class gives the forms what WinForms
+''' does; elsewhere it is the plain DataGridView.
 ''' </summary>
 Public Class DataGridViewEX
     Inherits DataGridView
 
     Private Shared ReadOnly OnMono As Boolean = Type.GetType("Mono.Runtime") IsNot Nothing
+
+    Private Const NonPublicInstance As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
 
     ' 編集開始時の編集コントロールの文字列
     Private EditStartText As String
@@ -19,10 +22,15 @@ Public Class DataGridViewEX
     ''' </summary>
     Public Shadows ReadOnly Property IsCurrentCellDirty() As Boolean
         Get
-            If OnMono AndAlso IsCurrentCellInEditMode AndAlso EditingControl IsNot Nothing Then
-                Return MyBase.IsCurrentCellDirty OrElse EditingControl.Text <> EditStartText
-            End If
+            If MonoEditing Then Return MyBase.IsCurrentCellDirty OrElse EditingControl.Text <> EditStartText
             Return MyBase.IsCurrentCellDirty
+        End Get
+    End Property
+
+    ' Mono is editing a cell, or ending its edit (its CommitEdit)
+    Private ReadOnly Property MonoEditing() As Boolean
+        Get
+            Return OnMono AndAlso IsCurrentCellInEditMode AndAlso EditingControl IsNot Nothing
         End Get
     End Property
 
@@ -32,21 +40,24 @@ Public Class DataGridViewEX
     End Sub
 
     ''' <summary>
-    ''' WinForms order: CellValidating; CellParsing only when it was not cancelled; the value committed; then
-    ''' CellValidated.
+    ''' WinForms order: CellValidating with the text as edited; CellParsing only when it was not cancelled; the
+    ''' value committed; then CellValidated.
     ''' </summary>
     Protected Overrides Sub OnCellValidating(ByVal e As DataGridViewCellValidatingEventArgs)
+        If Not MonoEditing Then
+            MyBase.OnCellValidating(e)
+            Exit Sub
+        End If
+
+        Dim parsedValue As Object = e.FormattedValue
+        GetType(DataGridViewCellValidatingEventArgs).GetField("formattedValue", NonPublicInstance).SetValue(e, EditingControl.Text)
         MyBase.OnCellValidating(e)
-        If Not OnMono OrElse e.Cancel OrElse Not IsCurrentCellDirty Then Exit Sub
+        If e.Cancel OrElse Not IsCurrentCellDirty Then Exit Sub
 
         Dim cell As DataGridViewCell = Rows(e.RowIndex).Cells(e.ColumnIndex)
         Dim parsing As New DataGridViewCellParsingEventArgs(e.RowIndex, e.ColumnIndex, e.FormattedValue, cell.ValueType, cell.InheritedStyle)
         OnCellParsing(parsing)
-        If parsing.ParsingApplied Then
-            cell.Value = parsing.Value
-        Else
-            cell.Value = cell.ParseFormattedValue(e.FormattedValue, cell.InheritedStyle, Nothing, Nothing)
-        End If
+        cell.Value = If(parsing.ParsingApplied, parsing.Value, parsedValue)
 
         MyBase.OnCellValidated(New DataGridViewCellEventArgs(e.ColumnIndex, e.RowIndex))
         ValidatedRaised = True
@@ -61,11 +72,25 @@ Public Class DataGridViewEX
         MyBase.OnCellValidated(e)
     End Sub
 
+    ''' <summary>
+    ''' Text that Mono cannot parse ends its edit with a data error before CellValidating: as in WinForms,
+    ''' CellValidating sees the text first, and the data error follows only when it was not cancelled.
+    ''' </summary>
+    Protected Overrides Sub OnDataError(ByVal displayErrorDialogIfNoHandler As Boolean, ByVal e As DataGridViewDataErrorEventArgs)
+        If MonoEditing AndAlso (e.Context And DataGridViewDataErrorContexts.Commit) <> 0 Then
+            Dim validating As DataGridViewCellValidatingEventArgs = CType(Activator.CreateInstance(GetType(DataGridViewCellValidatingEventArgs),
+                NonPublicInstance, Nothing, New Object() {e.ColumnIndex, e.RowIndex, EditingControl.Text}, Nothing), DataGridViewCellValidatingEventArgs)
+            MyBase.OnCellValidating(validating)
+            If validating.Cancel Then Exit Sub
+        End If
+        MyBase.OnDataError(displayErrorDialogIfNoHandler, e)
+    End Sub
+
     Protected Overrides Sub OnCellFormatting(ByVal e As DataGridViewCellFormattingEventArgs)
         MyBase.OnCellFormatting(e)
-        ' As in WinForms, a cell holding DBNull shows the column's NullValue.
-        If OnMono AndAlso Not e.FormattingApplied AndAlso IsDBNull(e.Value) Then
-            e.Value = e.CellStyle.NullValue
+        ' As in WinForms, a cell holding DBNull shows the column's NullValue (Mono's cell style lacks it).
+        If OnMono AndAlso Not e.FormattingApplied AndAlso IsDBNull(e.Value) AndAlso e.ColumnIndex >= 0 Then
+            e.Value = Columns(e.ColumnIndex).DefaultCellStyle.NullValue
             e.FormattingApplied = True
         End If
     End Sub

@@ -23,7 +23,7 @@ Partial Class dlgSetup
     Private Sub InitializeComponent()
         Me.pnlView = New System.Windows.Forms.Panel()
         Me.pnlCustomer = New System.Windows.Forms.Panel()
-        Me.cbCustomerName = New System.Windows.Forms.ComboBox()
+        Me.cbCustomerName = New メール便計算システム.ComboBoxEX()
         Me.lblCustomer = New System.Windows.Forms.Label()
         Me.txtCustomerCD = New System.Windows.Forms.TextBox()
         Me.lblCategory = New System.Windows.Forms.Label()
@@ -201,7 +201,7 @@ Partial Class dlgSetup
     Friend WithEvents btnImport As System.Windows.Forms.Button
     Friend WithEvents dgvView As メール便計算システム.DataGridViewEX
     Friend WithEvents lblCustomer As System.Windows.Forms.Label
-    Friend WithEvents cbCustomerName As System.Windows.Forms.ComboBox
+    Friend WithEvents cbCustomerName As メール便計算システム.ComboBoxEX
     Friend WithEvents pnlCustomer As System.Windows.Forms.Panel
     Friend WithEvents txtCustomerCD As System.Windows.Forms.TextBox
     Friend WithEvents btnAdd As System.Windows.Forms.Button

@@ -33,7 +33,7 @@ Partial Class frmMain
         Me.txtTotal = New System.Windows.Forms.TextBox()
         Me.lblTotal = New System.Windows.Forms.Label()
         Me.pnlView1 = New System.Windows.Forms.Panel()
-        Me.lbCustomerName = New System.Windows.Forms.ListBox()
+        Me.lbCustomerName = New メール便計算システム.ListBoxEX()
         Me.pnltxtCustomerCD = New System.Windows.Forms.Panel()
         Me.lblCustomer = New System.Windows.Forms.Label()
         Me.txtCustomerCD = New System.Windows.Forms.TextBox()
@@ -233,7 +233,7 @@ Partial Class frmMain
     Friend WithEvents cbMailSize As System.Windows.Forms.ComboBox
     Friend WithEvents pnltxtCustomerCD As System.Windows.Forms.Panel
     Friend WithEvents txtCustomerCD As System.Windows.Forms.TextBox
-    Friend WithEvents lbCustomerName As System.Windows.Forms.ListBox
+    Friend WithEvents lbCustomerName As メール便計算システム.ListBoxEX
     Friend WithEvents lblCustomer As System.Windows.Forms.Label
 
 End Class

@@ -108,6 +108,35 @@ Friend Module Ui
         Return main
     End Function
 
+    ' A started program whose database holds two customers, two sizes, two regions and every rate:
+    ' 料金 = サイズID * 100 + 地域ID * 10.
+    Public Sub Seed()
+        ClearProfile()
+        Using main As frmMain = StartMain()
+        End Using
+        For Each sql As String In {"INSERT INTO 顧客マスタ (顧客CD, 顧客) VALUES ('00001', '山田商店')",
+                                   "INSERT INTO 顧客マスタ (顧客CD, 顧客) VALUES ('00002', '佐藤商事')",
+                                   "INSERT INTO サイズマスタ (サイズ) VALUES ('A4')", "INSERT INTO サイズマスタ (サイズ) VALUES ('B5')",
+                                   "INSERT INTO 地域マスタ (地域) VALUES ('東京')", "INSERT INTO 地域マスタ (地域) VALUES ('大阪')",
+                                   "INSERT INTO 料金マスタ (顧客ID, サイズID, 地域ID, 料金) SELECT 顧客ID, サイズID, 地域ID, サイズID * 100 + 地域ID * 10 FROM 顧客マスタ, サイズマスタ, 地域マスタ"}
+            Execute(sql)
+        Next
+        Settings.Instance = Nothing
+    End Sub
+
+    ' Types text into a cell and leaves it, as a user does with Enter.
+    Public Sub Edit(ByVal grid As DataGridView, ByVal row As Integer, ByVal column As String, ByVal text As String, ByVal ParamArray answers() As Action(Of Form))
+        grid.CurrentCell = grid.Rows(row).Cells(column)
+        grid.BeginEdit(True)
+        grid.EditingControl.Text = text
+        Run(Sub() grid.EndEdit(), answers)
+    End Sub
+
+    ' Rows of a master or of 料金マスタ, as the program reads them
+    Public Function Count(ByVal table As String, ByVal filter As String) As Integer
+        Return GetTable(table).Select(filter).Length
+    End Function
+
     ' Runs SQL on the program's database through the OleDb provider that the program uses (the stand-in
     ' compiled into it, else System.Data's).
     Public Sub Execute(ByVal sql As String)
