@@ -34,7 +34,8 @@ Public Class dlgImport
     End Sub
 
     Private Sub dlgImport_Shown(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Shown
-        OpenFile()
+        ' OpenFile may close the dialog, which Mono allows only once its modal loop runs, so it runs from there.
+        BeginInvoke(New MethodInvoker(AddressOf OpenFile))
     End Sub
 
     Private Sub dlgInport_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing

@@ -28,7 +28,8 @@ Namespace Global.System.Data.OleDb
             End If
 
             Dim rows As New List(Of String())
-            For Each line As String In File.ReadAllLines(Path.Combine(folder, fileName), Text.Encoding.Default)
+            ' Jet reads the system's ANSI code page; this system's text is UTF-8.
+            For Each line As String In File.ReadAllLines(Path.Combine(folder, fileName), Text.Encoding.UTF8)
                 Using parser As New TextFieldParser(New StringReader(line))
                     parser.SetDelimiters(",")
                     rows.Add(If(line = "", New String() {}, parser.ReadFields()))

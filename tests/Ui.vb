@@ -51,26 +51,32 @@ Friend Module Ui
         Dim seen As New HashSet(Of Form)(Application.OpenForms.Cast(Of Form)())
         Depth += 1
         Dim level As Integer = Depth
+        Dim top As Form = Nothing
+        Dim ticks As Integer = 0
         Dim timer As New Timer With {.Interval = 50}
         AddHandler timer.Tick,
             Sub()
                 If level <> Depth Then Exit Sub
-                For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
-                    If f.Modal AndAlso f.Visible AndAlso seen.Add(f) Then
-                        If pending.Count = 0 Then
-                            unexpected.Add(f.GetType().Name & " " & f.Text)
-                            f.BeginInvoke(Sub() f.DialogResult = DialogResult.Cancel)
-                        Else
-                            Dim answer As Action(Of Form) = pending.Dequeue()
-                            f.BeginInvoke(Sub() answer(f))
-                        End If
-                    End If
-                Next
+                ' The window on top, the one a user would answer, once it has stayed on top for a while (a
+                ' dialog may open another as soon as it shows)
+                Dim f As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(x) x.Modal AndAlso x.Visible)
+                If f IsNot top Then
+                    top = f
+                    ticks = 0
+                End If
+                ticks += 1
+                If f Is Nothing OrElse ticks < 3 OrElse Not seen.Add(f) Then Exit Sub
+                If pending.Count = 0 Then
+                    unexpected.Add(f.GetType().Name & " " & f.Text)
+                    f.BeginInvoke(Sub() f.DialogResult = DialogResult.Cancel)
+                Else
+                    Dim answer As Action(Of Form) = pending.Dequeue()
+                    f.BeginInvoke(Sub() answer(f))
+                End If
             End Sub
         timer.Start()
         Try
             stepAction()
-            Application.DoEvents()
         Finally
             timer.Stop()
             timer.Dispose()
