@@ -3,16 +3,6 @@ Imports NPOI.HSSF.UserModel
 
 Public Class ImportExportTests
 
-    Private Shared Function OpenSetup(ByVal category As String) As dlgSetup
-        Seed()
-        Using main As frmMain = StartMain()
-        End Using
-        Dim dlg As New dlgSetup
-        dlg.Show()
-        dlg.cbCategory.Text = category
-        Return dlg
-    End Function
-
     Private Shared Function WriteCsv(ByVal name As String, ByVal ParamArray lines() As String) As String
         Dim file As String = Path.Combine(Desktop, name)
         IO.File.WriteAllLines(file, lines)

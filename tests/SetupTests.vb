@@ -1,22 +1,12 @@
 Public Class SetupTests
 
-    ' The setup dialog over the seeded database, as 設定 opens it
-    Private Shared Function OpenSetup() As dlgSetup
-        Seed()
-        Using main As frmMain = StartMain()
-        End Using
-        Dim dlg As New dlgSetup
-        dlg.Show()
-        Return dlg
-    End Function
-
     Private Shared Function Column(ByVal grid As DataGridView, ByVal name As String) As Object()
         Return grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells(name).Value).ToArray()
     End Function
 
     <Fact>
     Public Sub CategoriesListTheirTablesAndRatesOneCustomerAtATime()
-        Using dlg As dlgSetup = OpenSetup()
+        Using dlg As dlgSetup = OpenSetup("顧客")
             Assert.Equal({"山田商店", "佐藤商事"}, Column(dlg.dgvView, "顧客"))
             dlg.cbCategory.Text = "サイズ"
             Assert.Equal({"A4", "B5"}, Column(dlg.dgvView, "サイズ"))
@@ -39,7 +29,7 @@ Public Class SetupTests
 
     <Fact>
     Public Sub AddMakesANewMasterWithARateRowForEveryPairingOfTheOtherTwo()
-        Using dlg As dlgSetup = OpenSetup()
+        Using dlg As dlgSetup = OpenSetup("顧客")
             dlg.btnAdd.PerformClick()
             Assert.Equal({"00001", "00002", "00003"}, Column(dlg.dgvView, "顧客CD"))
             Assert.Equal(1, Count("顧客マスタ", "顧客ID = 3 AND 顧客CD = '00003' AND 顧客 = '新しい顧客1'"))
@@ -60,7 +50,7 @@ Public Class SetupTests
 
     <Fact>
     Public Sub DeleteAsksThenRemovesTheRowAndItsRates()
-        Using dlg As dlgSetup = OpenSetup()
+        Using dlg As dlgSetup = OpenSetup("顧客")
             dlg.dgvView.CurrentCell = dlg.dgvView.Rows(1).Cells("顧客")
             Run(Sub() dlg.btnDelete.PerformClick(), Press(DialogResult.Cancel))
             Assert.Equal("顧客 佐藤商事 を削除します。", Messages.Single())
@@ -76,7 +66,7 @@ Public Class SetupTests
 
     <Fact>
     Public Sub CustomerCodeMustBeFiveDigitsAndUnique()
-        Using dlg As dlgSetup = OpenSetup()
+        Using dlg As dlgSetup = OpenSetup("顧客")
             Edit(dlg.dgvView, 0, "顧客CD", "123", Press(DialogResult.OK))
             Edit(dlg.dgvView, 0, "顧客CD", "0000a", Press(DialogResult.OK))
             Edit(dlg.dgvView, 0, "顧客CD", "00002", Press(DialogResult.OK))
@@ -91,7 +81,7 @@ Public Class SetupTests
 
     <Fact>
     Public Sub NamesAreRequiredAtMost255CharactersWithoutQuoteAndUnique()
-        Using dlg As dlgSetup = OpenSetup()
+        Using dlg As dlgSetup = OpenSetup("顧客")
             dlg.cbCategory.Text = "地域"
             Edit(dlg.dgvView, 0, "地域", "", Press(DialogResult.OK))
             Edit(dlg.dgvView, 0, "地域", New String("あ"c, 256), Press(DialogResult.OK))
@@ -107,7 +97,7 @@ Public Class SetupTests
 
     <Fact>
     Public Sub RateMustBeHalfWidthDigits()
-        Using dlg As dlgSetup = OpenSetup()
+        Using dlg As dlgSetup = OpenSetup("顧客")
             dlg.cbCategory.Text = "料金"
             Edit(dlg.dgvView, 0, "料金", "1O0", Press(DialogResult.OK))
             Assert.Equal("料金は半角数字で入力してください。", Messages.Single())

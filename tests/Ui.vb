@@ -34,7 +34,7 @@ Friend Module Ui
         Directory.CreateDirectory(Desktop)
         ' The program copies the template from beside the exe it runs as, here the test host.
         Dim template As String = Path.Combine(Application.StartupPath, "Data.mdb")
-        If Not File.Exists(template) Then File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data.mdb"), template)
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data.mdb"), template, True)
         Settings.Instance = Nothing
         Messages.Clear()
     End Sub
@@ -129,6 +129,15 @@ Friend Module Ui
         Next
         Settings.Instance = Nothing
     End Sub
+
+    ' The setup dialog over the seeded database, as 設定 opens it, on a category
+    Public Function OpenSetup(ByVal category As String) As dlgSetup
+        Seed()
+        Dim dlg As New dlgSetup
+        dlg.Show()
+        dlg.cbCategory.Text = category
+        Return dlg
+    End Function
 
     ' Types text into a cell and leaves it, as a user does with Enter.
     Public Sub Edit(ByVal grid As DataGridView, ByVal row As Integer, ByVal column As String, ByVal text As String, ByVal ParamArray answers() As Action(Of Form))
