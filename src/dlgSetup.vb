@@ -305,8 +305,9 @@ Public Class dlgSetup
 
         Dim d As New dlgImport(Me)
         d.ShowDialog()
-        ' Reloads the grid so it shows the imported data.
+        ' Reloads the grid so it shows the imported data, for 料金 those of the picked customer.
         SetdgvView()
+        cbCustomerName_SelectedValueChanged(cbCustomerName, EventArgs.Empty)
 
     End Sub
 

@@ -52,6 +52,9 @@ Public Class ImportExportTests
             Assert.Equal("2 件の料金をインポートしました。", Messages.Last())
             Assert.Equal(1, Count("料金マスタ", "顧客ID = 2 AND サイズID = 3 AND 地域ID = 3 AND 料金 = 500"))
             Assert.Equal(1, Count("料金マスタ", "顧客ID = 2 AND サイズID = 1 AND 地域ID = 1 AND 料金 = 150"))
+            ' The grid still shows only the picked customer's rates.
+            Assert.Equal("00001", dlg.txtCustomerCD.Text)
+            Assert.Equal(Enumerable.Repeat(1, 3 * 3).ToArray(), dlg.dgvView.Rows.Cast(Of DataGridViewRow).Select(Function(r) CInt(r.Cells("顧客ID").Value)).ToArray())
         End Using
     End Sub
 
