@@ -2,8 +2,8 @@
 ''' The grid of all four forms. Mono's DataGridView raises the editing events otherwise than WinForms: a cell
 ''' edited by keyboard is not dirty in CellValidating, which gets the value already parsed (text that does not
 ''' parse never reaches it), CellParsing is never raised, CellValidated comes before the new value is committed,
-''' and a cell holding DBNull shows empty. Where the runtime is Mono, this class gives the forms what WinForms
-''' does; elsewhere it is the plain DataGridView.
+''' a cell holding DBNull shows empty, and a row picked by its header does not become the current row. Where
+''' the runtime is Mono, this class gives the forms what WinForms does; elsewhere it is the plain DataGridView.
 ''' </summary>
 Public Class DataGridViewEX
     Inherits DataGridView
@@ -84,6 +84,21 @@ Public Class DataGridViewEX
             If validating.Cancel Then Exit Sub
         End If
         MyBase.OnDataError(displayErrorDialogIfNoHandler, e)
+    End Sub
+
+    ''' <summary>
+    ''' As in WinForms, a row picked by its header becomes the current row, at the current column or else the
+    ''' first visible one (Mono only selects it).
+    ''' </summary>
+    Protected Overrides Sub OnMouseDown(ByVal e As MouseEventArgs)
+        Dim hit As HitTestInfo = HitTest(e.X, e.Y)
+        If OnMono AndAlso e.Button = MouseButtons.Left AndAlso hit.Type = DataGridViewHitTestType.RowHeader Then
+            Dim column As DataGridViewColumn = If(CurrentCell Is Nothing, Columns.GetFirstColumn(DataGridViewElementStates.Visible), CurrentCell.OwningColumn)
+            If column IsNot Nothing Then CurrentCell = Rows(hit.RowIndex).Cells(column.Index)
+            ' An edit that fails its validation keeps the current row, and its message shows once.
+            If CurrentCellAddress.Y <> hit.RowIndex Then Exit Sub
+        End If
+        MyBase.OnMouseDown(e)
     End Sub
 
     Protected Overrides Sub OnCellFormatting(ByVal e As DataGridViewCellFormattingEventArgs)

@@ -65,6 +65,22 @@ Public Class SetupTests
     End Sub
 
     <Fact>
+    Public Sub DeleteTakesTheRowPickedByItsHeader()
+        Using dlg As dlgSetup = OpenSetup("サイズ")
+            Dim grid As DataGridView = dlg.dgvView
+            Dim header = grid.GetCellDisplayRectangle(-1, 1, False)
+            Dim click As New MouseEventArgs(MouseButtons.Left, 1, header.X + header.Width \ 2, header.Y + header.Height \ 2, 0)
+            For Each name As String In {"OnMouseDown", "OnMouseUp", "OnMouseClick"}
+                GetType(Control).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid, {click})
+            Next
+            Run(Sub() dlg.btnDelete.PerformClick(), Press(DialogResult.OK))
+            Assert.Equal("サイズ B5 を削除します。", Messages.Single())
+            Assert.Equal({"A4"}, Column(grid, "サイズ"))
+            Assert.Equal(0, Count("サイズマスタ", "サイズ = 'B5'"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub CustomerCodeMustBeFiveDigitsAndUnique()
         Using dlg As dlgSetup = OpenSetup("顧客")
             Edit(dlg.dgvView, 0, "顧客CD", "123", Press(DialogResult.OK))
