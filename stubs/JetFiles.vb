@@ -32,7 +32,8 @@ Namespace Global.System.Data.OleDb
             For Each line As String In File.ReadAllLines(Path.Combine(folder, fileName), Text.Encoding.UTF8)
                 Using parser As New TextFieldParser(New StringReader(line))
                     parser.SetDelimiters(",")
-                    rows.Add(If(line = "", New String() {}, parser.ReadFields()))
+                    ' An empty line, or one of spaces, is a row of empty fields.
+                    rows.Add(If(parser.ReadFields(), New String() {}))
                 End Using
             Next
             If names.Count = 0 Then

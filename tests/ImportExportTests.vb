@@ -59,6 +59,46 @@ Public Class ImportExportTests
     End Sub
 
     <Fact>
+    Public Sub ALineOfSpacesEndsTheRowsAsAnEmptyLineDoes()
+        Using dlg As dlgSetup = OpenSetup("サイズ")
+            Import(dlg, WriteCsv("sizes.csv", "XL", "   ", "XS"), Press(DialogResult.OK))
+            Assert.Equal("1 件のサイズをインポートしました。", Messages.Single())
+            Assert.Equal({"A4", "B5", "XL"}, dlg.dgvView.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells("サイズ").Value).ToArray())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RateNamesMatchWithoutRegardToCase()
+        Using dlg As dlgSetup = OpenSetup("料金")
+            Execute("UPDATE 顧客マスタ SET 顧客 = 'Beta' WHERE 顧客ID = 1")
+            Execute("UPDATE サイズマスタ SET サイズ = 'S' WHERE サイズID = 1")
+            Execute("UPDATE 地域マスタ SET 地域 = 'East' WHERE 地域ID = 1")
+            Import(dlg, WriteCsv("rates.csv", "beta,s,EAST,777"), Press(DialogResult.OK))
+            Assert.Equal(1, Count("料金マスタ", "顧客ID = 1 AND サイズID = 1 AND 地域ID = 1 AND 料金 = 777"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ARateTheLongColumnCannotHoldIsRefusedAndTheProgramStillStarts()
+        Using dlg As dlgSetup = OpenSetup("料金")
+            For Each rate As String In {"99999999999", "abc"}
+                Dim refused As Exception = Nothing
+                Run(Sub() dlg.btnImport.PerformClick(),
+                    Choose(WriteCsv("rates.csv", "山田商店,A4,東京," & rate)),
+                    Sub(f)
+                        refused = Record.Exception(Sub() CType(f, dlgImport).btnImport.PerformClick())
+                        CType(f, dlgImport).btnCancel.PerformClick()
+                    End Sub)
+                Assert.NotNull(refused)
+            Next
+        End Using
+        Using main As frmMain = StartMain()
+            main.txtCustomerCD.Text = "00001"
+            Assert.Equal({110, 120, 210, 220}, main.dgvView.Rows.Cast(Of DataGridViewRow).Select(Function(r) CInt(r.Cells("料金").Value)).ToArray())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub MistakesAreListedAndNothingIsWritten()
         Using dlg As dlgSetup = OpenSetup("顧客")
             Dim errors As String()() = Nothing

@@ -71,7 +71,15 @@ Friend Module Ui
                     f.BeginInvoke(Sub() f.DialogResult = DialogResult.Cancel)
                 Else
                     Dim answer As Action(Of Form) = pending.Dequeue()
-                    f.BeginInvoke(Sub() answer(f))
+                    ' An answer that does not fit the window cancels it, and the step fails.
+                    f.BeginInvoke(Sub()
+                                      Try
+                                          answer(f)
+                                      Catch ex As Exception
+                                          unexpected.Add(f.GetType().Name & " " & f.Text & ": " & ex.Message)
+                                          f.DialogResult = DialogResult.Cancel
+                                      End Try
+                                  End Sub)
                 End If
             End Sub
         timer.Start()
