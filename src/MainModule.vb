@@ -7,7 +7,9 @@ Module MainModule
     ' ヘルプのホームページを開く
     Public Sub LoadHelp()
         Try
-            Process.Start("http://www.manual.example/MS/Help/Help.html")
+            Dim strHelp As String = "http://www.manual.example/MS/Help/Help.html"
+            ' Mono's shell hands no address to the desktop: its opener, xdg-open, takes it as Windows' shell does
+            If Type.GetType("Mono.Runtime") IsNot Nothing Then Process.Start("xdg-open", strHelp) Else Process.Start(strHelp)
         Catch Ex As System.ComponentModel.Win32Exception When Ex.ErrorCode = -2147467259
             ' Both branches only show the message. Exceptions other than Win32Exception propagate
             ' to the caller.

@@ -73,7 +73,7 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
-    Public Sub MenuButtonsOpenTheSetupReloadTheViewShowTheHelpErrorAndClose()
+    Public Sub MenuButtonsOpenTheSetupReloadTheViewOpenTheHelpAndClose()
         Seed()
         Using main As frmMain = StartMain()
             Run(Sub() main.btnSetup.PerformClick(),
@@ -83,10 +83,25 @@ Public Class MainWindowTests
                 End Sub)
             Assert.Equal(3, main.lbCustomerName.Items.Count)
 
-            ' With no browser opener on the PATH, ヘルプ shows the error.
+            ' ヘルプ hands the help address to the desktop's opener, xdg-open (here a script that keeps its
+            ' arguments); with no opener on the PATH it shows the error.
             Dim path As String = Environment.GetEnvironmentVariable("PATH")
-            Environment.SetEnvironmentVariable("PATH", "/nonexistent")
+            Dim opener As String = Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "mailbin-opener")).FullName
+            Dim kept As String = IO.Path.Combine(opener, "args")
+            File.Delete(kept)
+            File.WriteAllText(IO.Path.Combine(opener, "xdg-open"), "#!/bin/sh" & vbLf & "echo ""$@"" > """ & kept & ".new"" && mv """ & kept & ".new"" """ & kept & """" & vbLf)
+            Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("chmod", "+x xdg-open") With {.UseShellExecute = False, .WorkingDirectory = opener}).WaitForExit()
             Try
+                Environment.SetEnvironmentVariable("PATH", opener & ":" & path)
+                Run(Sub() main.btnHelp.PerformClick())
+                Dim until As Date = Now.AddSeconds(10)
+                Do Until File.Exists(kept) OrElse Now > until
+                    Threading.Thread.Sleep(100)
+                Loop
+                Assert.Equal("http://www.manual.example/MS/Help/Help.html", File.ReadAllText(kept).Trim())
+                Assert.Empty(Messages)
+
+                Environment.SetEnvironmentVariable("PATH", "/nonexistent")
                 Run(Sub() main.btnHelp.PerformClick(), Press(DialogResult.OK))
             Finally
                 Environment.SetEnvironmentVariable("PATH", path)
