@@ -36,7 +36,7 @@ Public Class ImportExportTests
             Dim shown As DataTable = Import(dlg, WriteCsv("customers.csv", "00003,鈴木商店", "00004,""田中,商会"""), Press(DialogResult.OK))
             Assert.Equal({"顧客CD", "顧客"}, shown.Columns.Cast(Of DataColumn).Select(Function(c) c.ColumnName).ToArray())
             Assert.Equal("2 件の顧客をインポートしました。", Messages.Last())
-            Assert.Equal({"山田商店", "佐藤商事", "鈴木商店", "田中,商会"}, dlg.dgvView.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells("顧客").Value).ToArray())
+            Assert.Equal({"山田商店", "佐藤商事", "鈴木商店", "田中,商会"}, Column(dlg.dgvView, "顧客"))
             Assert.Equal(4, Count("料金マスタ", "顧客ID = 4"))
             Assert.False(File.Exists(Path.Combine(Desktop, "schema.ini")))
 
@@ -63,7 +63,7 @@ Public Class ImportExportTests
         Using dlg As dlgSetup = OpenSetup("サイズ")
             Import(dlg, WriteCsv("sizes.csv", "XL", "   ", "XS"), Press(DialogResult.OK))
             Assert.Equal("1 件のサイズをインポートしました。", Messages.Single())
-            Assert.Equal({"A4", "B5", "XL"}, dlg.dgvView.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells("サイズ").Value).ToArray())
+            Assert.Equal({"A4", "B5", "XL"}, Column(dlg.dgvView, "サイズ"))
         End Using
     End Sub
 

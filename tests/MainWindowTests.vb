@@ -34,7 +34,7 @@ Public Class MainWindowTests
         Using main As frmMain = StartMain()
             main.txtCustomerCD.Text = "00001"
             main.cbMailSize.SelectedIndex = 2
-            Assert.Equal({"B5", "B5"}, main.dgvView.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells("サイズ").Value).ToArray())
+            Assert.Equal({"B5", "B5"}, Column(main.dgvView, "サイズ"))
             main.cbMailSize.SelectedIndex = 0
             Assert.Equal(4, main.dgvView.Rows.Count)
         End Using

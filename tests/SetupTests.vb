@@ -1,9 +1,5 @@
 Public Class SetupTests
 
-    Private Shared Function Column(ByVal grid As DataGridView, ByVal name As String) As Object()
-        Return grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells(name).Value).ToArray()
-    End Function
-
     <Fact>
     Public Sub CategoriesListTheirTablesAndRatesOneCustomerAtATime()
         Using dlg As dlgSetup = OpenSetup("顧客")

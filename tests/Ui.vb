@@ -155,6 +155,11 @@ Friend Module Ui
         Run(Sub() grid.EndEdit(), answers)
     End Sub
 
+    ' The values of a grid's column, row by row
+    Public Function Column(ByVal grid As DataGridView, ByVal name As String) As Object()
+        Return grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells(name).Value).ToArray()
+    End Function
+
     ' Rows of a master or of 料金マスタ, as the program reads them
     Public Function Count(ByVal table As String, ByVal filter As String) As Integer
         Return GetTable(table).Select(filter).Length
