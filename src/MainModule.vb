@@ -322,8 +322,9 @@ Module MainModule
                     Else
                         If strCol <> "" Then strCol &= ", "
                         ' Hidden columns are skipped here and in the row loop in the same order,
-                        ' so each value lines up with its header. Every column is created as text.
-                        strCol &= col.HeaderText & " String"
+                        ' so each value lines up with its header. Every column is created as text;
+                        ' brackets let headers such as x and = stand as column names.
+                        strCol &= "[" & col.HeaderText & "] String"
                     End If
                 Next
 

@@ -68,13 +68,13 @@ Namespace Global.System.Data.OleDb
             Me.FilePath = filePath
         End Sub
 
-        ' "CREATE TABLE Sheet1 (A String, ...)" starts the sheet with its header row; "INSERT INTO Sheet1 (A, ...)
-        ' VALUES ('a', ...)" adds a row, '' in a literal standing for '.
+        ' "CREATE TABLE Sheet1 ([A] String, ...)" starts the sheet with its header row, a name bracketed or not;
+        ' "INSERT INTO Sheet1 ([A], ...) VALUES ('a', ...)" adds a row, '' in a literal standing for '.
         Public Function Execute(ByVal commandText As String) As Integer
             Dim create As Match = Regex.Match(commandText, "^CREATE TABLE (\S+) \((.*)\)$")
             If create.Success Then
                 Workbook = New HSSFWorkbook()
-                AddRow(Workbook.CreateSheet(create.Groups(1).Value), Regex.Split(create.Groups(2).Value.Replace(" String", ""), ", "))
+                AddRow(Workbook.CreateSheet(create.Groups(1).Value), Regex.Split(create.Groups(2).Value.Replace(" String", ""), ", ").Select(Function(name) name.Trim("["c, "]"c)).ToList())
                 Return 0
             End If
             Dim insert As Match = Regex.Match(commandText, "^INSERT INTO (\S+) \(.*?\) VALUES \((.*)\)$")
