@@ -368,10 +368,12 @@ Public Class dlgSetup
             If e.RowIndex < dgvView.Rows.Count - 1 AndAlso e.Value = dgvView.Rows(e.RowIndex + 1).Cells(e.ColumnIndex).Value Then
 
                 ' Covers the bottom grid line in the back colour so equal cells appear merged.
-                e.Graphics.DrawLine( _
-                    New Pen(e.CellStyle.BackColor), _
-                    New Point(e.CellBounds.Left, e.CellBounds.Bottom - 1), _
-                    New Point(e.CellBounds.Right - 2, e.CellBounds.Bottom - 1))
+                Using p As New Pen(e.CellStyle.BackColor)
+                    e.Graphics.DrawLine( _
+                        p, _
+                        New Point(e.CellBounds.Left, e.CellBounds.Bottom - 1), _
+                        New Point(e.CellBounds.Right - 2, e.CellBounds.Bottom - 1))
+                End Using
 
             End If
 

@@ -107,8 +107,10 @@ Public Class frmMain
             If e.RowIndex < dgvView.Rows.Count - 1 AndAlso e.Value = dgvView.Rows(e.RowIndex + 1).Cells(e.ColumnIndex).Value Then
 
                 ' 下部のセル区切り線を背景色で消す
-                e.Graphics.DrawLine(New Pen(e.CellStyle.BackColor), New Point(e.CellBounds.Left, e.CellBounds.Bottom - 1), _
-                                                                     New Point(e.CellBounds.Right - 2, e.CellBounds.Bottom - 1))
+                Using p As New Pen(e.CellStyle.BackColor)
+                    e.Graphics.DrawLine(p, New Point(e.CellBounds.Left, e.CellBounds.Bottom - 1), _
+                                                                         New Point(e.CellBounds.Right - 2, e.CellBounds.Bottom - 1))
+                End Using
             End If
 
             ' Handled stops the default painting, which would redraw the borders and text removed
