@@ -10,6 +10,7 @@ Public Class dlgImport
     Dim xFilePath As String '開いているファイルのディレクトリ
     Dim xFileName As String '開いているファイルのファイル名
     Dim xTable As DataTable '開いているファイルのデータテーブル
+    Dim xSchema() As Byte 'CSVフォルダに元からあるschema.iniファイルの内容
 
     ''' <summary>
     ''' True lets the form close; False blocks closing.
@@ -183,6 +184,9 @@ Public Class dlgImport
                 Exit Sub
             End Try
 
+            ' 元からあるschema.iniファイルは、読み込みの後で元に戻す
+            If IO.File.Exists(xFilePath & "\schema.ini") Then xSchema = IO.File.ReadAllBytes(xFilePath & "\schema.ini")
+
             ' データベースのデータテーブルに値を代入する
             Try
                 Using myConnection As New System.Data.OleDb.OleDbConnection
@@ -214,9 +218,10 @@ Public Class dlgImport
                 MessageBox.Show(ex.Message, "エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 EndFlag = True
                 Me.Close()
+                Exit Sub
             Finally
-                ' Runs on success and failure alike, and removes any schema.ini in the CSV folder,
-                ' including one that was there before.
+                ' Runs on success and failure alike; a schema.ini that was there before gets its
+                ' contents back.
                 DeleteSchema()
             End Try
 
@@ -236,7 +241,11 @@ Public Class dlgImport
 
     ' schemaファイル削除
     Private Sub DeleteSchema()
-        IO.File.Delete(xFilePath & "\schema.ini")
+        If xSchema Is Nothing Then
+            IO.File.Delete(xFilePath & "\schema.ini")
+        Else
+            IO.File.WriteAllBytes(xFilePath & "\schema.ini", xSchema)
+        End If
     End Sub
 
     ' 最初の空行から後ろの行を全て削除
@@ -437,7 +446,7 @@ Public Class dlgImport
                     ' 整数チェック
                     Select Case xTable.Columns(i).ColumnName
 
-                        Case "顧客CD"
+                        Case "顧客CD", "料金"
                             If IsInteger(xTableRow(i)) = False Then
                                 ErrorTable.Rows.Add( _
                                     xTable.Rows.IndexOf(xTableRow) + 1 & "行目", _

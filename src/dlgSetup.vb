@@ -315,9 +315,9 @@ Public Class dlgSetup
 
         Dim filename = cbCategory.Text + "リスト" + Now.ToString("yyMMdd") + ".xls"
         If cbCategory.Text = "料金" Then
-            ' Substring(6) skips the five-digit code and the space in the display text. For
-            ' example, "00012 abc" gives "abc".
-            filename = "料金リスト(" + cbCustomerName.Text.Substring(6) + ")" + Now.ToString("yyMMdd") + ".xls"
+            ' Mid from the 7th character skips the five-digit code and the space in the display
+            ' text. For example, "00012 abc" gives "abc", and no customer gives "".
+            filename = "料金リスト(" + Mid(cbCustomerName.Text, 7) + ")" + Now.ToString("yyMMdd") + ".xls"
         End If
 
         ' dgvView（DataGridView）をエクセルファイルに変換

@@ -41,8 +41,11 @@ Public Class ImportExportTests
             Assert.False(File.Exists(Path.Combine(Desktop, "schema.ini")))
 
             dlg.cbCategory.Text = "サイズ"
+            Dim ownSchema As String = "[other.csv]" & vbCrLf & "ColNameHeader=True" & vbCrLf
+            File.WriteAllText(Path.Combine(Desktop, "schema.ini"), ownSchema)
             Import(dlg, WriteCsv("sizes.csv", "C4"), Press(DialogResult.OK))
             Assert.Equal(4 * 2, Count("料金マスタ", "サイズID = 3"))
+            Assert.Equal(ownSchema, File.ReadAllText(Path.Combine(Desktop, "schema.ini")))
             dlg.cbCategory.Text = "地域"
             Import(dlg, WriteCsv("regions.csv", "名古屋"), Press(DialogResult.OK))
             Assert.Equal(4 * 3, Count("料金マスタ", "地域ID = 3"))
@@ -81,16 +84,14 @@ Public Class ImportExportTests
     <Fact>
     Public Sub ARateTheLongColumnCannotHoldIsRefusedAndTheProgramStillStarts()
         Using dlg As dlgSetup = OpenSetup("料金")
-            For Each rate As String In {"99999999999", "abc"}
-                Dim refused As Exception = Nothing
-                Run(Sub() dlg.btnImport.PerformClick(),
-                    Choose(WriteCsv("rates.csv", "山田商店,A4,東京," & rate)),
-                    Sub(f)
-                        refused = Record.Exception(Sub() CType(f, dlgImport).btnImport.PerformClick())
-                        CType(f, dlgImport).btnCancel.PerformClick()
-                    End Sub)
-                Assert.NotNull(refused)
-            Next
+            Dim refused As Exception = Nothing
+            Run(Sub() dlg.btnImport.PerformClick(),
+                Choose(WriteCsv("rates.csv", "山田商店,A4,東京,99999999999")),
+                Sub(f)
+                    refused = Record.Exception(Sub() CType(f, dlgImport).btnImport.PerformClick())
+                    CType(f, dlgImport).btnCancel.PerformClick()
+                End Sub)
+            Assert.NotNull(refused)
         End Using
         Using main As frmMain = StartMain()
             main.txtCustomerCD.Text = "00001"
@@ -130,6 +131,9 @@ Public Class ImportExportTests
                 ({"1行目", "顧客が登録されていません。"}),
                 ({"2行目", "サイズが登録されていません。"}),
                 ({"2行目", "地域が登録されていません。"})}, errors)
+            Import(dlg, WriteCsv("rates2.csv", "山田商店,A4,東京,100", "山田商店,B5,東京,abc"), listErrors)
+            Assert.Equal({
+                ({"2行目", "料金 は半角数字で入力してください。"})}, errors)
 
             Assert.Equal(2, Count("顧客マスタ", ""))
             Assert.Equal(0, Count("料金マスタ", "料金 = 100"))
@@ -137,10 +141,15 @@ Public Class ImportExportTests
     End Sub
 
     <Fact>
-    Public Sub AFileNameThatIsNotHalfWidthAlphanumericIsRefusedAndCancelImportsNothing()
+    Public Sub AFileNameThatIsNotHalfWidthAlphanumericOrAFileThatCannotBeReadIsRefusedAndCancelImportsNothing()
         Using dlg As dlgSetup = OpenSetup("顧客")
             Run(Sub() dlg.btnImport.PerformClick(), Choose(WriteCsv("顧客.csv", "00003,鈴木商店")), Press(DialogResult.OK))
             Assert.Equal("インポートするファイルは、ファイル名が半角英数字である必要があります。", Messages.Single())
+
+            File.WriteAllText(Path.Combine(Desktop, "schema.ini"), "[other.csv]")
+            Run(Sub() dlg.btnImport.PerformClick(), Choose(WriteCsv("broken.csv", "00003,""鈴木商店")), Press(DialogResult.OK))
+            Assert.Equal(2, Messages.Count)
+            Assert.Equal("[other.csv]", File.ReadAllText(Path.Combine(Desktop, "schema.ini")))
 
             Run(Sub() dlg.btnImport.PerformClick(), Choose(WriteCsv("customers.csv", "00003,鈴木商店")),
                 Sub(f) CType(f, dlgImport).btnCancel.PerformClick())
@@ -165,6 +174,11 @@ Public Class ImportExportTests
             Assert.Equal(110.ToString("c"), ReadSheet(file)(1)(2))
             Run(Sub() dlg.btnExport.PerformClick(), Press(DialogResult.OK), Press(DialogResult.OK), Press(DialogResult.OK))
             Assert.Equal(99.ToString("c"), ReadSheet(file)(1)(2))
+
+            ' An unknown code picks no customer: the file is named with an empty customer.
+            dlg.txtCustomerCD.Text = "99999"
+            Run(Sub() dlg.btnExport.PerformClick(), Press(DialogResult.OK), Press(DialogResult.OK))
+            Assert.Equal({({"サイズ", "地域", "料金"})}, ReadSheet(Path.Combine(Desktop, "料金リスト()" & Now.ToString("yyMMdd") & ".xls")))
         End Using
     End Sub
 
