@@ -249,12 +249,12 @@ Module MainModule
                     ' コマンドの設定
                     '   >> INSERT
                     '      >> 顧客ID, サイズID, 地域ID (新規)
-                    For Each dataCient As DataRow In dtClientMaster.Rows
+                    For Each dataClient As DataRow In dtClientMaster.Rows
                         For Each dataSize As DataRow In dtSizeMaster.Rows
 
                             Cmd.CommandText = "INSERT INTO 料金マスタ (顧客ID, サイズID, 地域ID) VALUES (?, ?, ?)"
                             Cmd.Parameters.Clear()
-                            Cmd.Parameters.AddWithValue("@顧客ID", dataCient("顧客ID").ToString)
+                            Cmd.Parameters.AddWithValue("@顧客ID", dataClient("顧客ID").ToString)
                             Cmd.Parameters.AddWithValue("@サイズID", dataSize("サイズID").ToString)
                             Cmd.Parameters.AddWithValue("@地域ID", strID)
                             Cmd.ExecuteNonQuery()

@@ -39,13 +39,13 @@ Public Class dlgImport
         BeginInvoke(New MethodInvoker(AddressOf OpenFile))
     End Sub
 
-    Private Sub dlgInport_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub dlgImport_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ' Close() called from code also reports UserClosing, so every close path must set EndFlag
         ' to True first or the dialog stays open.
         If e.CloseReason = CloseReason.UserClosing And EndFlag = False Then e.Cancel = True
     End Sub
 
-    Private Sub dlgInport_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub dlgImport_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         ' The dialog disposes itself once closed, so callers must not reuse the instance.
         Me.Dispose()
     End Sub

@@ -139,7 +139,7 @@ Public Class frmMain
 
     End Sub
 
-    Private Sub DataGridViewMain_CellValidated(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvView.CellValidated
+    Private Sub dgvView_CellValidated(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvView.CellValidated
 
         ' 数量が編集された場合
         If dgvView.Columns(e.ColumnIndex).Name <> "数量" Then Exit Sub
@@ -214,7 +214,7 @@ Public Class frmMain
     End Sub
 
     ' lbCustomerName関連イベント
-    Private Sub lbcustomerName_SelectedValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles lbCustomerName.SelectedValueChanged
+    Private Sub lbCustomerName_SelectedValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles lbCustomerName.SelectedValueChanged
 
         ' bindされていない場合
         If lbCustomerName.DataSource Is Nothing Then Exit Sub
