@@ -81,8 +81,7 @@ Public Class dlgImport
 
             ImportDatabase(strMasterName)
             ' Counts CSV rows, not rows the database changed.
-            Dim ImportCount As Integer = xTable.Rows.Count
-            MessageBox.Show(ImportCount.ToString & " 件の" & Me.Text.Replace("インポート - ", "") & "をインポートしました。", "インポート完了")
+            MessageBox.Show(xTable.Rows.Count.ToString & " 件の" & Me.Text.Replace("インポート - ", "") & "をインポートしました。", "インポート完了")
 
             EndFlag = True
             Me.DialogResult = DialogResult.OK

@@ -53,11 +53,11 @@ Public Class dlgSetup
         ' filters the new rate table, not the previous category's table.
         SetdgvView()
 
-        pnlCustomer.Visible = Convert.ToBoolean(cbCategory.Text = "料金")
+        pnlCustomer.Visible = cbCategory.Text = "料金"
 
         ' Rate rows cannot be added or deleted here; the click handlers also return early for 料金.
-        btnAdd.Visible = Not Convert.ToBoolean(cbCategory.Text = "料金")
-        btnDelete.Visible = Not Convert.ToBoolean(cbCategory.Text = "料金")
+        btnAdd.Visible = cbCategory.Text <> "料金"
+        btnDelete.Visible = cbCategory.Text <> "料金"
 
     End Sub
 

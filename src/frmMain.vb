@@ -184,10 +184,8 @@ Public Class frmMain
             lbCustomerName.SelectedValue = -1
         Else
 
-            Dim oleDbCon As OleDbConnection = New OleDbConnection(Provider)
-            Using oleDbCon
-                Dim cmd As oleDbCommand = oleDbCon.CreateCommand()
-                Using cmd
+            Using oleDbCon As New OleDbConnection(Provider)
+                Using cmd As OleDbCommand = oleDbCon.CreateCommand()
                     cmd.CommandText = "SELECT 顧客ID FROM 顧客マスタ WHERE 顧客CD = ?"
                     ' OLE DB parameters are positional; the name is ignored and only the order
                     ' matches the ?.
@@ -310,12 +308,9 @@ Public Class frmMain
         dgvView.DataSource() = Nothing
         dgvView.Columns.Clear()
 
-        Dim oleDbCon As OleDbConnection = New OleDbConnection(Provider)
-        Using oleDbCon
-            Dim cmd As oleDbCommand = oleDbCon.CreateCommand()
-            Using cmd
-                Dim da As OleDbDataAdapter = New OleDbDataAdapter(cmd)
-                Using da
+        Using oleDbCon As New OleDbConnection(Provider)
+            Using cmd As OleDbCommand = oleDbCon.CreateCommand()
+                Using da As New OleDbDataAdapter(cmd)
                     Dim dt As DataTable = New DataTable
                     cmd.CommandText = "SELECT * FROM 料金情報"
                     da.Fill(dt)
@@ -351,12 +346,9 @@ Public Class frmMain
 
     Private Sub SetlbCustomerName()
 
-        Dim oleDbCon As OleDbConnection = New OleDbConnection(Provider)
-        Using oleDbCon
-            Dim cmd As oleDbCommand = oleDbCon.CreateCommand()
-            Using cmd
-                Dim da As OleDbDataAdapter = New OleDbDataAdapter(cmd)
-                Using da
+        Using oleDbCon As New OleDbConnection(Provider)
+            Using cmd As OleDbCommand = oleDbCon.CreateCommand()
+                Using da As New OleDbDataAdapter(cmd)
                     Dim dt As DataTable = New DataTable
                     cmd.CommandText = "SELECT * FROM 顧客情報"
                     da.Fill(dt)
@@ -375,12 +367,9 @@ Public Class frmMain
     Private Sub SetcbMailSize()
         cbMailSize.Items.Clear()
 
-        Dim oleDbCon As OleDbConnection = New OleDbConnection(Provider)
-        Using oleDbCon
-            Dim cmd As oleDbCommand = oleDbCon.CreateCommand()
-            Using cmd
-                Dim da As OleDbDataAdapter = New OleDbDataAdapter(cmd)
-                Using da
+        Using oleDbCon As New OleDbConnection(Provider)
+            Using cmd As OleDbCommand = oleDbCon.CreateCommand()
+                Using da As New OleDbDataAdapter(cmd)
                     Dim dt As DataTable = New DataTable
                     cmd.CommandText = "SELECT * FROM サイズマスタ"
                     da.Fill(dt)
