@@ -154,9 +154,9 @@ Public Class dlgSetup
             Exit Sub
         End If
 
-        Dim flt As String = "顧客ID = -1"
+        Dim filter As String = "顧客ID = -1"
         If cbCustomerName.SelectedValue Is Nothing = False Then
-            flt = "顧客ID = " + Convert.ToString(cbCustomerName.SelectedValue)
+            filter = "顧客ID = " + Convert.ToString(cbCustomerName.SelectedValue)
 
             ' The display text is expected to start with the customer code followed by a space.
             ' For example, "00012 abc" gives 00012. TextChanged fires again only if this text
@@ -166,7 +166,7 @@ Public Class dlgSetup
 
         Dim dt As DataTable
         dt = dgvView.DataSource
-        dt.DefaultView.RowFilter = flt
+        dt.DefaultView.RowFilter = filter
 
     End Sub
 
@@ -432,13 +432,13 @@ Public Class dlgSetup
                 Dim dt As DataTable
                 dt = dgvView.DataSource
 
-                Dim str As String = cbCategory.Text + "ID"
-                Dim sdr As DataRow()
+                Dim IDColumnName As String = cbCategory.Text + "ID"
+                Dim selectedRow As DataRow()
                 ' The row being edited is excluded by its ID so it does not count as its own
                 ' duplicate.
-                sdr = dt.Select(dgvView.Columns(e.ColumnIndex).Name + " = '" & e.FormattedValue & "' AND " & str & " <> " & dgvView.CurrentRow.Cells(str).Value.ToString())
+                selectedRow = dt.Select(dgvView.Columns(e.ColumnIndex).Name + " = '" & e.FormattedValue & "' AND " & IDColumnName & " <> " & dgvView.CurrentRow.Cells(IDColumnName).Value.ToString())
 
-                If sdr.Length >= 1 Then
+                If selectedRow.Length >= 1 Then
                     MessageBox.Show( _
                         e.FormattedValue & " は既に登録されています。", _
                         "入力エラー", _
@@ -497,12 +497,12 @@ Public Class dlgSetup
             Dim dt As DataTable
             dt = dgvView.DataSource
 
-            Dim str As String = cbCategory.Text + "ID"
-            Dim sdr As DataRow()
+            Dim IDColumnName As String = cbCategory.Text + "ID"
+            Dim selectedRow As DataRow()
             ' Quotes are doubled so the filter expression parses.
-            sdr = dt.Select(dgvView.Columns(e.ColumnIndex).Name + " = '" & e.FormattedValue.ToString().Replace("'", "''") & "' AND " & str & " <> " & dgvView.CurrentRow.Cells(str).Value.ToString())
+            selectedRow = dt.Select(dgvView.Columns(e.ColumnIndex).Name + " = '" & e.FormattedValue.ToString().Replace("'", "''") & "' AND " & IDColumnName & " <> " & dgvView.CurrentRow.Cells(IDColumnName).Value.ToString())
 
-            If sdr.Length >= 1 Then
+            If selectedRow.Length >= 1 Then
                 MessageBox.Show( _
                     e.FormattedValue & " は既に登録されています。", _
                     "入力エラー", _
