@@ -305,7 +305,7 @@ Public Class frmMain
     Private Sub SetdgvView()
 
         ' データグリッドビューのクリア
-        dgvView.DataSource() = Nothing
+        dgvView.DataSource = Nothing
         dgvView.Columns.Clear()
 
         Using oleDbCon As New OleDbConnection(Provider)
@@ -324,7 +324,7 @@ Public Class frmMain
                     dt.Columns.Add(dc)
                     dc = New DataColumn("小計", GetType(Integer))
                     dt.Columns.Add(dc)
-                    dgvView.DataSource() = dt
+                    dgvView.DataSource = dt
                 End Using
             End Using
         End Using
@@ -405,7 +405,7 @@ Public Class frmMain
         End If
 
         ' 選択されたサイズが「すべて」でなければ
-        If cbMailSize.SelectedIndex = 0 = False Then
+        If cbMailSize.SelectedIndex <> 0 Then
             ' The size text is matched as a quoted string, e.g. 顧客ID = 3 AND サイズ = 'A4'.
             filter &= " AND サイズ = '" & cbMailSize.Text & "'"
         End If
